@@ -221,10 +221,10 @@
                          dobbirthday = startdate.getDate() + '/' + parseInt(startdate.getMonth() + 1) + '/' + startdate.getFullYear();
                         
                          var paientvisitcreate5;
-                         paientvisitcreate5 = Date.parse(StartDate);
+                         paientvisitcreate5 = Date.parse(dobofpatient);
 
                          var paientvisitcreateenddate5;
-                         paientvisitcreateenddate5 = Date.parse(EndDate);
+                         paientvisitcreateenddate5 = Date.parse(today);
                          var minDay5 = new Date(date_of_birth.getFullYear() + 12, date_of_birth.getMonth(), date_of_birth.getDate());
                         
                          if (datenow < minDay5) {
@@ -488,7 +488,7 @@
             </asp:UpdateProgress>
             <div id="divMessage" class="divLoadStatus" style="display: none">
             </div>
-            <asp:UpdatePanel ID="UpdatePanel2" runat="server" style="height:83%">
+            <asp:UpdatePanel ID="UpdatePanel2" runat="server">
                 <ContentTemplate>
                     <div id="SearchListDiv" runat="server" style="display: none; height: 100%;">
                        <asp:HiddenField ID="hfBrPatientID" runat="server" ClientIDMode="Static" />

@@ -123,6 +123,7 @@ Public Class OP_SearchPatients
         txtSearchPatientID.Value = ""
         txtSearchServiceNum.Value = ""
         txtSearchNationalID.Value = ""
+        txtAddress.Value = ""
         SearchListDiv.Visible = False
         ' Both Visible and the inline display style are reset, because the search turns the list
         ' on through both.
@@ -156,7 +157,7 @@ Public Class OP_SearchPatients
         ' Each registration needs its own key because a second script block with the same type and
         ' key is ignored. The seconds-resolution timestamp alone would collide within one request,
         ' so the next Rnd value is appended.
-        ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), DateTime.Now.ToString("yyyyMMddHHmmss") & CStr(Rnd(500)), sMsg, True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), DateTime.Now.ToString("yyyyMMddHHmmss") & CStr(Rnd(500)), sMsg, True)
     End Sub
 
     Private Sub SearchPatient()
@@ -180,7 +181,7 @@ Public Class OP_SearchPatients
                 ' browser. The value is JavaScript-encoded because it sits inside a quoted script
                 ' literal.
                 txtSearchPatientID.Value = PatBLL.PatientNumberConvert(txtSearchPatientID.Value.Trim)
-                RunScript("$('#txtSearchPatientID').val('" & HttpUtility.JavaScriptStringEncode(txtSearchPatientID.Value) & "')")
+                RunScript("$('#txtSearchPatientID').val('" & HttpUtility.JavaScriptStringEncode(txtSearchPatientID.Value) & "');")
                 Criteria.Add("PtNo", "=", txtSearchPatientID.Value.Trim(), "AND")
             End If
             If (txtSearchMobile.Value.Trim.Length > 0) Then
