@@ -12,7 +12,9 @@ mariadb -e "CREATE DATABASE IF NOT EXISTS cas; CREATE USER IF NOT EXISTS 'cas'@'
             GRANT ALL ON cas.* TO 'cas'@'localhost';"
 mariadb cas < db/schema.sql
 
+# A server from an earlier start is stopped, and its port is free once its closed connections are.
 pkill -f "fastcgi-mono-server4.exe" && while pgrep -f "fastcgi-mono-server4.exe" > /dev/null; do sleep 0.5; done
+while ss -Htan state time-wait "( sport = :$FCGI_PORT )" | grep -q .; do sleep 1; done
 nginx -p "$PWD/" -c /tmp/opdesk-nginx.conf -s stop 2> /dev/null || true
 PATH="$PWD/stubs:$PATH" MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:"$PWD/src" \
     /socket=tcp:127.0.0.1:$FCGI_PORT > /tmp/opdesk-fastcgi.log 2>&1 &
