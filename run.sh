@@ -16,7 +16,7 @@ mariadb cas < db/schema.sql
 pkill -f "fastcgi-mono-server4.exe" && while pgrep -f "fastcgi-mono-server4.exe" > /dev/null; do sleep 0.5; done
 while ss -Htan state time-wait "( sport = :$FCGI_PORT )" | grep -q .; do sleep 1; done
 nginx -p "$PWD/" -c /tmp/opdesk-nginx.conf -s stop 2> /dev/null || true
-PATH="$PWD/stubs:$PATH" MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:"$PWD/src" \
+PATH="$PWD/stubs:$PATH" nohup fastcgi-mono-server4 /applications=/:"$PWD/src" \
     /socket=tcp:127.0.0.1:$FCGI_PORT > /tmp/opdesk-fastcgi.log 2>&1 &
 sed "s/HTTP_PORT/$HTTP_PORT/; s/FCGI_PORT/$FCGI_PORT/" nginx.conf > /tmp/opdesk-nginx.conf
 sleep 1
