@@ -280,8 +280,10 @@ Public Class OP_SearchPatients
             RunScript("  $('#imgMenuSelector').hide(); $('#doctor').css('display', 'none');")
 
         Catch ex As Exception
-            ' Any failure during the search is absorbed here, and the page is left without a
-            ' message.
+            ' A failure during the search is logged and the user is told the search failed.
+            _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , " & "Exception: " & ex.Message & _
+                              " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            ShowMessage("Failed to Search Patient Details.")
             dtPatients.Dispose()
         End Try
     End Sub

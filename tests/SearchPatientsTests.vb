@@ -76,6 +76,13 @@ Public Class SearchPatientsTests
         Dim sHtml As String = Search(oSite, New Dictionary(Of String, String) From {{"txtSearchEmail", "nobody@"}})
         Assert.Equal("No patient found in given criteria", Message(sHtml))
         Assert.DoesNotContain("id=""SearchListDiv""", sHtml)
+        ' Without its patient table the search fails, and says so.
+        Process.Start("mariadb", "cas -e ""RENAME TABLE Patient TO PatientGone""").WaitForExit()
+        Try
+            Assert.Equal("Failed to Search Patient Details.", Message(Search(oSite, New Dictionary(Of String, String) From {{"txtSearchMobile", "555"}})))
+        Finally
+            Process.Start("mariadb", "cas -e ""RENAME TABLE PatientGone TO Patient""").WaitForExit()
+        End Try
     End Sub
 
     <Fact>
