@@ -44,11 +44,10 @@ Public Class SearchPatientsTests
     <Fact>
     Public Sub PatientIDIsConvertedSearchedAndWrittenBack()
         Dim oSite As Site = Site.SignedIn()
-        For Each sTyped In {"op42", "77", "x-1"}
-            Dim sHtml As String = Search(oSite, New Dictionary(Of String, String) From {{"txtSearchPatientID", sTyped}})
-            Dim sExpected As String = New Dictionary(Of String, String) From {{"op42", "OP00000042"}, {"77", "0000000077"}, {"x-1", "X-1"}}(sTyped)
-            Assert.Equal(sExpected, Site.FieldValue(sHtml, "txtSearchPatientID"))
-            Assert.Equal(If(sTyped = "x-1", {}, {sExpected}), Site.GridPatients(sHtml))
+        For Each kvTyped In New Dictionary(Of String, String) From {{"op42", "OP00000042"}, {"77", "0000000077"}, {"x-1", "X-1"}}
+            Dim sHtml As String = Search(oSite, New Dictionary(Of String, String) From {{"txtSearchPatientID", kvTyped.Key}})
+            Assert.Equal(kvTyped.Value, Site.FieldValue(sHtml, "txtSearchPatientID"))
+            Assert.Equal(If(kvTyped.Key = "x-1", {}, {kvTyped.Value}), Site.GridPatients(sHtml))
         Next
     End Sub
 
