@@ -117,7 +117,7 @@
             else {
                 if (e.keyCode == 13) {
 
-                    var dobofpatient5 = $('#dtDOB_OP_Create').val();
+                    var dobofpatient = $('#dtDOB_OP_Create').val();
                     $('#btnSearch').click();
                 }
 
@@ -220,14 +220,14 @@
                          var dobbirthday;
                          dobbirthday = startdate.getDate() + '/' + parseInt(startdate.getMonth() + 1) + '/' + startdate.getFullYear();
                         
-                         var paientvisitcreate5;
-                         paientvisitcreate5 = Date.parse(dobofpatient);
+                         var paientvisitcreate;
+                         paientvisitcreate = Date.parse(dobofpatient);
 
-                         var paientvisitcreateenddate5;
-                         paientvisitcreateenddate5 = Date.parse(today);
-                         var minDay5 = new Date(date_of_birth.getFullYear() + 12, date_of_birth.getMonth(), date_of_birth.getDate());
+                         var paientvisitcreateenddate;
+                         paientvisitcreateenddate = Date.parse(today);
+                         var minDay = new Date(date_of_birth.getFullYear() + 12, date_of_birth.getMonth(), date_of_birth.getDate());
                         
-                         if (datenow < minDay5) {
+                         if (datenow < minDay) {
 
                              $("#divMessage").html(" Patient cannot be OP created");
                              $('#divMessage').dialog({
