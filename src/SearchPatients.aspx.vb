@@ -57,7 +57,7 @@ Public Class OP_SearchPatients
                 ' searches at once. Unknown values fill nothing, so the search then reports that
                 ' no criteria were given.
                 If Request("SearchBy") <> "" Then
-                    Select Case Request("SearchBy").ToString.ToLower().Trim
+                    Select Case Request("SearchBy").ToLower().Trim
                         Case "patient id"
                             txtSearchPatientID.Focus()
                             ' If SearchValue is absent, ToUpper fails and the catch below sends
